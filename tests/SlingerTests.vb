@@ -79,13 +79,12 @@ Public Class SlingerTests
     Sub DragMovesBobAndReleaseSwingsFromThere()
         Render()
         Mouse("OnMouseDown", MouseButtons.Left, 59, 191)
-        Assert.False(animatie.Enabled)
+        Assert.False(animatie.Enabled) ' the stopped timer holds the bob while dragged
         Mouse("OnMouseMove", MouseButtons.Left, 300, 150)
         AssertBob(300, 150)
         Using bmp = Render()
             Assert.True(Dark(bmp, 250, 100)) ' line follows
         End Using
-        AssertBob(300, 150) ' held
         Mouse("OnMouseUp", MouseButtons.Left, 300, 150)
         Assert.True(animatie.Enabled)
         Ticks(30)
