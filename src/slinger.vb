@@ -98,8 +98,8 @@ Public Class slinger
             positieslinger_y = e.Y - MIDDELPUNT_Y
 
             ' A bob dragged to or above pivot height is held on the horizontal line at plus or
-            ' minus pi/2.
-            If positieslinger_y <= 0 AndAlso positieslinger_x < 0 Then
+            ' minus pi/2; straight above the pivot, that puts it on the pivot.
+            If positieslinger_y <= 0 AndAlso positieslinger_x <= 0 Then
 
                 positieslinger_y = 0
                 theta0 = Math.PI / -2
@@ -146,8 +146,8 @@ Public Class slinger
     ' Om de slinger te tekenen
     Private Sub pb_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pb.Paint
 
-        ' De slinger laten zwingen
-        If Not dragging Then
+        ' De slinger laten zwingen; a bob on the pivot (length 0) stays there
+        If Not dragging AndAlso lengte > 0 Then
 
             ' Formule om te wisselen in welke hoek de slinger staat
             theta = theta0 * Math.Cos(Math.Sqrt(9.81 / lengte) * 4 * tijd)

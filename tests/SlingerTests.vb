@@ -114,6 +114,17 @@ Public Class SlingerTests
         Mouse("OnMouseUp", MouseButtons.Left, 80, 20)
         Ticks(27)
         AssertBob(320, 50)
+
+        ' Straight above the pivot the bob is held on the pivot, stays there and can be dragged out again.
+        Mouse("OnMouseDown", MouseButtons.Left, 320, 50)
+        Mouse("OnMouseMove", MouseButtons.Left, 200, 20)
+        AssertBob(200, 50)
+        Mouse("OnMouseUp", MouseButtons.Left, 200, 20)
+        Ticks(5)
+        AssertBob(200, 50)
+        Mouse("OnMouseDown", MouseButtons.Left, 200, 50)
+        Mouse("OnMouseMove", MouseButtons.Left, 300, 150)
+        AssertBob(300, 150)
     End Sub
 
     <Fact>
