@@ -170,7 +170,7 @@ Public Class slinger
 
         ' DRAW door te cast als single
         e.Graphics.DrawLine(Pens.Black, _
-                            CSng(middelpunt_x), CSng(MIDDELPUNT_Y), _
+                            middelpunt_x, MIDDELPUNT_Y, _
                             Convert.ToSingle(middelpunt_x + positieslinger_x), _
                             Convert.ToSingle(MIDDELPUNT_Y + positieslinger_y))
 
